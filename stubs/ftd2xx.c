@@ -67,13 +67,12 @@ static void start_command(unsigned char c)
     static const unsigned char ack = '=';
     command = c;
     payload_len = 0;
-    payload_wanted = 0;
     switch (c) {
     case 'Q': case 'A': answer(&ack, 1); break;
     case 'i': answer(&ack, 1); answer(ident, 9); break;
     case 'a': answer(&ack, 1); payload_wanted = 2; break;
-    case 'd': answer(&ack, 1); answer(&eeprom[address % EEPROM_SIZE], 1); break;
-    case 'm': answer(&ack, 1); answer(&ram[address % EEPROM_SIZE], 1); break;
+    case 'd': answer(&ack, 1); answer(&eeprom[address], 1); break;
+    case 'm': answer(&ack, 1); answer(&ram[address], 1); break;
     case 'D': case 'M': case 'g': answer(&ack, 1); payload_wanted = 1; break;
     default: break; /* unknown letters go unanswered */
     }
@@ -82,9 +81,9 @@ static void start_command(unsigned char c)
 static void end_command(void)
 {
     switch (command) {
-    case 'a': address = payload[0] | payload[1] << 8; break;
-    case 'D': eeprom[address % EEPROM_SIZE] = payload[0]; save_eeprom(); break;
-    case 'M': ram[address % EEPROM_SIZE] = payload[0]; break;
+    case 'a': address = (payload[0] | payload[1] << 8) % EEPROM_SIZE; break;
+    case 'D': eeprom[address] = payload[0]; save_eeprom(); break;
+    case 'M': ram[address] = payload[0]; break;
     default: break; /* 'g': the command byte has no effect here */
     }
     payload_wanted = 0;
