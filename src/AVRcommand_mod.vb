@@ -40,15 +40,18 @@ Module AVRcommand_mod
         FT_Open(0, ftHandle)
         If FT_SetBaudRate(ftHandle, FT_BAUD.FT_BAUD_9600) <> FT_STATUS.FT_OK Then
             comErr = 1
+            FT_Close(ftHandle)
             Exit Sub
         End If
         ' The device must use the same framing, or its replies fail parity or come back wrong.
         If FT_SetDataCharacteristics(ftHandle, FT_BITS.FT_BITS_8, FT_STOP.FT_STOP_BITS_1, FT_PARITY.FT_PARITY_EVEN) <> FT_STATUS.FT_OK Then
             comErr = 1
+            FT_Close(ftHandle)
             Exit Sub
         End If
         If FT_SetRts(ftHandle) <> FT_STATUS.FT_OK Then
             comErr = 1
+            FT_Close(ftHandle)
             Exit Sub
         End If
         ' Reached only after all three settings succeed.

@@ -114,6 +114,14 @@ static int status(int ftHandle)
     return opened && ftHandle == HANDLE ? FT_OK : FT_INVALID_HANDLE;
 }
 
+int FT_Close(int ftHandle)
+{
+    int s = status(ftHandle);
+    if (s == FT_OK)
+        opened = 0;
+    return s;
+}
+
 int FT_SetBaudRate(int ftHandle, int BaudRate) { return status(ftHandle); }
 
 int FT_SetDataCharacteristics(int ftHandle, unsigned char WordLength, unsigned char StopBits,
