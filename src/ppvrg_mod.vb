@@ -39,32 +39,32 @@ Module ppvrg_mod
 
     Sub ShowDataString_ppvrg()
 
-        Dim Data, pos As UInt32
+        Dim position, length As UInt32
 
 
         ' Cleared here so the message reflects only lookups made in this call.
         dataError = 0
 
-        pos = GetDataPosition(avrDataString, "05:", 0)
-        Data = GetDataLength(avrDataString, pos)
-        Form1.OpenClose.Text = avrDataString.Substring(pos, Data)
+        position = GetDataPosition(avrDataString, "05:", 0)
+        length = GetDataLength(avrDataString, position)
+        Form1.OpenClose.Text = avrDataString.Substring(position, length)
 
-        pos = GetDataPosition(avrDataString, "06:", 0)
-        Data = GetDataLength(avrDataString, pos)
-        Form1.CloseOpen.Text = avrDataString.Substring(pos, Data)
+        position = GetDataPosition(avrDataString, "06:", 0)
+        length = GetDataLength(avrDataString, position)
+        Form1.CloseOpen.Text = avrDataString.Substring(position, length)
 
-        pos = GetDataPosition(avrDataString, "07:", 0)
-        Data = GetDataLength(avrDataString, pos)
-        Form1.OpenTime.Text = avrDataString.Substring(pos, Data)
+        position = GetDataPosition(avrDataString, "07:", 0)
+        length = GetDataLength(avrDataString, position)
+        Form1.OpenTime.Text = avrDataString.Substring(position, length)
 
-        pos = GetDataPosition(avrDataString, "08:", 0)
-        Data = GetDataLength(avrDataString, pos)
+        position = GetDataPosition(avrDataString, "08:", 0)
+        length = GetDataLength(avrDataString, position)
         ' The text "1" converts to True and "0" to False. Other non-numeric text throws.
-        Form1.Compensation.Checked = avrDataString.Substring(pos, Data)
+        Form1.Compensation.Checked = avrDataString.Substring(position, length)
 
-        pos = GetDataPosition(avrDataString, "09:", 0)
-        Data = GetDataLength(avrDataString, pos)
-        Form1.PwTest.Checked = avrDataString.Substring(pos, Data)
+        position = GetDataPosition(avrDataString, "09:", 0)
+        length = GetDataLength(avrDataString, position)
+        Form1.PwTest.Checked = avrDataString.Substring(position, length)
 
         If dataError = 1 Then MsgBox("Data error!", MsgBoxStyle.OkOnly, "Error!")
 
