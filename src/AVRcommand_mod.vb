@@ -73,7 +73,6 @@ Module AVRcommand_mod
                 comErr = 1
                 Exit Sub
             End If
-        Else
         End If
     End Sub
 
