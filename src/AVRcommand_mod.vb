@@ -82,14 +82,12 @@ Module AVRcommand_mod
     ''' </summary>
     Public Function AVR_GetCTS() As Long
         Dim modem_status As Long
-        Dim cts As Long
 
         If FT_GetModemStatus(ftHandle, modem_status) <> FT_STATUS.FT_OK Then
             Return 0
         End If
         ' CTS is bit 4 of the modem status. For example, status &H30 gives (&H30 And 16) >> 4 = 1.
-        cts = (modem_status And 16) >> 4
-        Return cts
+        Return (modem_status And 16) >> 4
     End Function
 #End Region
 
